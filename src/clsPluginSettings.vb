@@ -18,9 +18,10 @@ Public Class clsPluginSettings
     ''' <summary>The locations to list; none lists them all.</summary>
     Public Property LocationCodeList As New List(Of StringValue)
 
+    Private Shared ReadOnly oSerializer As New XmlSerializer(GetType(clsPluginSettings))
+
     Public Function SerializeToXML() As String
         Using oWriter As New IO.StringWriter
-            Dim oSerializer As New XmlSerializer(GetType(clsPluginSettings))
             oSerializer.Serialize(oWriter, Me)
             Return oWriter.ToString
         End Using
@@ -30,7 +31,6 @@ Public Class clsPluginSettings
     Public Shared Function DeserializeFromXML(XML As String) As clsPluginSettings
         If String.IsNullOrEmpty(XML) Then Return New clsPluginSettings
         Using oReader As New IO.StringReader(XML)
-            Dim oSerializer As New XmlSerializer(GetType(clsPluginSettings))
             Return CType(oSerializer.Deserialize(oReader), clsPluginSettings)
         End Using
     End Function
