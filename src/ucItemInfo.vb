@@ -120,12 +120,14 @@ Public Class ucItemInfo
                 Dim oStock = CType(oItem, Stock)
                 Dim args = New Object() {oData, oStock.StkCode}
                 Dim t As System.Threading.Thread
-                ' Each item change starts its own thread. Background threads do not keep the
-                ' process alive when the application closes.
+                ' Each item change starts its own thread, and only the latest one may fill the list.
+                ' Background threads do not keep the process alive when the application closes.
                 t = New System.Threading.Thread(AddressOf RefreshQty2)
                 t.IsBackground = True
+                _RefreshThread = t
                 t.Start(args)
             Else
+                _RefreshThread = Nothing
                 lbLocQtys.Items.Clear()
             End If
         Catch ex As Exception
@@ -138,6 +140,10 @@ Public Class ucItemInfo
             End If
         End Try
     End Sub
+    ''' <summary>
+    ''' The thread started for the latest item. Set and read on the UI thread only.
+    ''' </summary>
+    Private _RefreshThread As System.Threading.Thread = Nothing
     Private Sub RefreshQty2(Params() As Object)
         Try
             ' The order of Params must match the args array built in RefreshQty: the connection
@@ -159,8 +165,11 @@ Public Class ucItemInfo
                              Where LocCodeList.Contains(f.LQLocCode)
             End If
             ' Invoke marshals to the UI thread. ToArray sits inside the delegate, so the query is
-            ' executed on the UI thread and the list is cleared and refilled in one step.
+            ' executed on the UI thread and the list is cleared and refilled in one step, unless a
+            ' later item change has started another thread or emptied the list since.
+            Dim oThread = System.Threading.Thread.CurrentThread
             lbLocQtys.Invoke(Sub()
+                                 If oThread IsNot _RefreshThread Then Exit Sub
                                  lbLocQtys.Items.Clear()
                                  lbLocQtys.Items.AddRange(qryLQ.ToArray)
                              End Sub)
@@ -176,15 +185,13 @@ Public Class ucItemInfo
             ErrorMsg(exApp.Message)
         Catch ex As Exception
             If IsDisposed Then Exit Sub
-            ' Unexpected errors are logged and shown only to dealers. For other users they are
-            ' dropped silently.
-            If oApp.UserInfo.IsDealer Then
-                LogError(ex)
-                ErrorMsg(String.Format("Application {0} captured an exception while" & vbCrLf & "Refreshing the Location Quantities! Please refresh the data!", oApp.AppName))
-                If DebugMode() OrElse oApp.UserInfo.IsDealer Then
-                    ErrorMsg(ex.Message)
-                    If DebugMode() Then Stop
-                End If
+            ' Unexpected errors are logged and shown to every user. Only dealers, or a debug run,
+            ' see the exception's own message.
+            LogError(ex)
+            ErrorMsg(String.Format("Application {0} captured an exception while" & vbCrLf & "Refreshing the Location Quantities! Please refresh the data!", oApp.AppName))
+            If DebugMode() OrElse oApp.UserInfo.IsDealer Then
+                ErrorMsg(ex.Message)
+                If DebugMode() Then Stop
             End If
         End Try
     End Sub
@@ -451,7 +458,7 @@ Public Class ucItemInfo
             e.Graphics.CompositingQuality = Drawing.Drawing2D.CompositingQuality.HighQuality
             e.DrawBackground()
             If (e.State And DrawItemState.Selected) = DrawItemState.Selected Then 'Selected
-                Using myBrush As Drawing.Brush = New Pen(Color.LightGray).Brush
+                Using myBrush As Drawing.Brush = New SolidBrush(Color.LightGray)
                     e.Graphics.FillRectangle(myBrush, e.Bounds)
                 End Using
             End If
@@ -459,7 +466,7 @@ Public Class ucItemInfo
             Dim LQColor As Color = Color.Black
             '
             Dim LQ As Object = CType(sender, ListBox).Items(e.Index)
-            Using myBrush As Drawing.Brush = New Pen(LQColor).Brush
+            Using myBrush As Drawing.Brush = New SolidBrush(LQColor)
                 ' Fixed columns of 50, 200 and 70 pixels, 320 in all. Text beyond a column is
                 ' clipped by its rectangle.
                 Dim rct1 As New Rectangle(e.Bounds.Location, New Size(50, e.Bounds.Height))
