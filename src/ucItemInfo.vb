@@ -388,10 +388,10 @@ Public Class ucItemInfo
 
     Private Sub UcShowHideLine1_StatusChanged(sender As Object, e As DataChangedEventArgs)
         ShowHide()
-        Dim Form1 = Me.FindForm
-        If TypeOf (Form1) Is myBaseForm Then
+        Dim oForm = Me.FindForm
+        If TypeOf (oForm) Is myBaseForm Then
             ' Stores the status by its enum name, which the Load handler reads back with TryParse.
-            CType(Form1, myBaseForm).PutFormRegKeyValue(String.Format("{0}: Initial Status", PluginRegKeyPrefix), [Enum].GetName(GetType(ucShowHideLine.enumStatus), CType(e.NowData, ucShowHideLine.enumStatus)))
+            CType(oForm, myBaseForm).PutFormRegKeyValue(String.Format("{0}: Initial Status", PluginRegKeyPrefix), [Enum].GetName(GetType(ucShowHideLine.enumStatus), CType(e.NowData, ucShowHideLine.enumStatus)))
         End If
     End Sub
 
@@ -404,7 +404,7 @@ Public Class ucItemInfo
         ' as designed.
         If oApp Is Nothing Then Exit Sub
         '
-        Dim Form1 = Me.FindForm
+        Dim oForm = Me.FindForm
         ' A configured height wins. Otherwise the list is sized to one row per configured location
         ' by adding placeholder rows and measuring PreferredHeight. If neither is set, the
         ' designer height stays.
@@ -423,9 +423,9 @@ Public Class ucItemInfo
         lbLocQtys.Items.Clear()
         '
         UcShowHideLine1.HeaderText = AboutFullName
-        If TypeOf (Form1) Is myBaseForm Then
+        If TypeOf (oForm) Is myBaseForm Then
             Dim Status As ucShowHideLine.enumStatus = 0
-            If [Enum].TryParse(CType(Form1, myBaseForm).GetFormRegKeyValue(String.Format("{0}: Initial Status", PluginRegKeyPrefix)), Status) Then
+            If [Enum].TryParse(CType(oForm, myBaseForm).GetFormRegKeyValue(String.Format("{0}: Initial Status", PluginRegKeyPrefix)), Status) Then
                 UcShowHideLine1.Status = Status
             End If
         End If
