@@ -86,14 +86,8 @@ Public Class ucItemInfo
         If ItemHash = _LastItemHash Then Exit Sub
         _LastItemHash = ItemHash
         '
-        Dim noItemErr As Boolean = False
-        '
         Try
-            noItemErr = True
-            '
             RefreshQty(If(oItem Is Nothing, Nothing, oItem.ItemObject))
-
-            noItemErr = False
         Catch exApp As myAppException
             ErrorMsg(exApp.Message)
         Catch ex As Exception
@@ -463,10 +457,8 @@ Public Class ucItemInfo
                 End Using
             End If
             '
-            Dim LQColor As Color = Color.Black
-            '
             Dim LQ As Object = CType(sender, ListBox).Items(e.Index)
-            Using myBrush As Drawing.Brush = New SolidBrush(LQColor)
+            Using myBrush As Drawing.Brush = New SolidBrush(Color.Black)
                 ' Fixed columns of 50, 200 and 70 pixels, 320 in all. Text beyond a column is
                 ' clipped by its rectangle.
                 Dim rct1 As New Rectangle(e.Bounds.Location, New Size(50, e.Bounds.Height))
