@@ -418,7 +418,7 @@ Public Class ucItemInfo
         '
         UcShowHideLine1.HeaderText = AboutFullName
         If TypeOf (oForm) Is myBaseForm Then
-            Dim Status As ucShowHideLine.enumStatus = 0
+            Dim Status As ucShowHideLine.enumStatus = ucShowHideLine.enumStatus.Show
             If [Enum].TryParse(CType(oForm, myBaseForm).GetFormRegKeyValue(String.Format("{0}: Initial Status", PluginRegKeyPrefix)), Status) Then
                 UcShowHideLine1.Status = Status
             End If
